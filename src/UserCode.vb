@@ -1123,7 +1123,7 @@ Public Module UserCode
         Dim pwd As String
         uid = e.Form.Controls("TextBox1").text
         lvsuo = e.Form.Controls("TextBox2").text
-        username = ProjectConfig.GetConfigValue("reguser" & ComputerId, "")
+        username = userrow("用户名")
 
         If uid = "" Then
             MessageBox.Show("请输入注册邮箱!")
