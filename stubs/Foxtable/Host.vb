@@ -195,7 +195,7 @@ Namespace Foxtable
                     For Each f In Forms.Values
                         If f.Opened Then f.Close()
                     Next
-                    SWF.Application.ExitThread()
+                    If SWF.Application.MessageLoop Then SWF.Application.ExitThread()
                 Finally
                     Exiting = False
                 End Try

@@ -97,6 +97,7 @@ Namespace Foxtable
 
         Public Sub SendAsync()
             Dim client As New Net.Mail.SmtpClient(Host) With {.Credentials = New Net.NetworkCredential(Account, Password)}
+            If client.PickupDirectoryLocation <> "" Then IO.Directory.CreateDirectory(client.PickupDirectoryLocation)
             client.Send(New Net.Mail.MailMessage(From, [To], Title, Content) With {.SubjectEncoding = System.Text.Encoding.UTF8, .BodyEncoding = System.Text.Encoding.UTF8})
         End Sub
     End Class

@@ -1,0 +1,70 @@
+' Drives the program as a user does: opens its forms, fills controls, clicks buttons,
+' and answers each modal box (message, file, folder or input) from a timer.
+Public Module Harness
+    Private ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+
+    ' A new database, loaded as the program loads it.
+    Public Sub Fresh()
+        IO.File.Delete(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "lawyer.mdb"))
+        Reload()
+    End Sub
+
+    Public Sub Reload()
+        Host.Load(GetType(ProjectFunctions).Assembly)
+    End Sub
+
+    Public Function Ctl(form As String, name As String) As Object
+        Return Forms(form).Controls(name)
+    End Function
+
+    ' Runs the action; each modal box gets the next answer (a DialogResult, or a path or text to enter), then OK.
+    ' Returns the texts of the message boxes shown.
+    Public Function Answer(action As Action, ParamArray answers() As Object) As List(Of String)
+        Dim said As New List(Of String)
+        Dim queue As New Queue(Of Object)(answers)
+        Dim timer As New SWF.Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each f In SWF.Application.OpenForms.Cast(Of SWF.Form).Where(Function(x) x.Modal).ToList()
+                                       Dim a = If(queue.Count > 0, queue.Dequeue(), SWF.DialogResult.OK)
+                                       Dim text = f.GetType().GetField("msgbox_text", Hidden)?.GetValue(f)
+                                       Dim owner = f.GetType().GetField("owner", Hidden)?.GetValue(f)
+                                       If text IsNot Nothing Then said.Add(CStr(text))
+                                       If TypeOf a Is String Then
+                                           If TypeOf owner Is SWF.FileDialog Then CType(owner, SWF.FileDialog).FileName = CStr(a)
+                                           If TypeOf owner Is SWF.FolderBrowserDialog Then CType(owner, SWF.FolderBrowserDialog).SelectedPath = CStr(a)
+                                           If owner Is Nothing Then f.Controls.OfType(Of SWF.TextBox).First().Text = CStr(a)
+                                           a = SWF.DialogResult.OK
+                                       End If
+                                       f.DialogResult = CType(a, SWF.DialogResult)
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+        Return said
+    End Function
+
+    Public Function Click(form As String, button As String, ParamArray answers() As Object) As List(Of String)
+        Return Answer(Sub() CType(Ctl(form, button), SWF.Button).PerformClick(), answers)
+    End Function
+
+    Public Function Open(form As String, ParamArray answers() As Object) As List(Of String)
+        Return Answer(Sub() Forms(form).Open(), answers)
+    End Function
+
+    ' A case saved straight into the table, as the case form would.
+    Public Function NewCase(name As String, ParamArray values() As Object) As Row
+        Dim r = Tables("案件信息").AddNew()
+        r("案件名称") = name
+        r("当事人") = "张三"
+        r("扩展1") = "进行中"
+        For i = 0 To values.Length - 1 Step 2
+            r(CStr(values(i))) = values(i + 1)
+        Next
+        r.Save()
+        Return r
+    End Function
+End Module
