@@ -139,6 +139,9 @@ Namespace Foxtable
             Set(value As Object)
                 If value Is Nothing OrElse (TypeOf value Is String AndAlso CStr(value) = "" AndAlso Base.Table.Columns(column).DataType IsNot GetType(String)) Then value = DBNull.Value
                 Base(column) = value
+                For Each t In Tables.Values
+                    If t.DataTable IsNot Nothing AndAlso t.DataTable.Base Is Base.Table AndAlso t.Current IsNot Nothing AndAlso t.Current.Base Is Base Then t.Bound.ForEach(Sub(b) b.ReadValue())
+                Next
             End Set
         End Property
 
@@ -236,6 +239,7 @@ Namespace Foxtable
         Public DataTable As DataTable
         Public ReadOnly BindingSource As New SWF.BindingSource
         Public Grid As SWF.DataGridView
+        Friend ReadOnly Bound As New List(Of SWF.Binding)
         Friend ColList As New List(Of Col)
         Private View As SD.DataView
         Private ReadOnly Parent As Table

@@ -98,7 +98,7 @@ Namespace Foxtable
                     Case "WebBrowser" : c = New WinForm.WebBrowser
                     Case "Chart" : c = New WinForm.Chart
                     Case "DateTimePicker"
-                        Dim d As New WinForm.DateTimePicker
+                        Dim d As New WinForm.DateTimePicker With {.Format = SWF.DateTimePickerFormat.Custom, .CustomFormat = "yyyy-MM-dd HH:mm"}
                         If handler <> "" Then late.Add(Sub() AddHandler d.ValueChanged, Sub() Invoke(handler, New ControlEventArgs(Me, d)))
                         c = d
                     Case "Button"
@@ -133,7 +133,7 @@ Namespace Foxtable
                 If bind <> "" Then
                     Dim i = bind.LastIndexOf("."c)
                     Dim prop = If(TypeOf c Is SWF.CheckBox, "Checked", If(TypeOf c Is SWF.DateTimePicker, "Value", "Text"))
-                    c.DataBindings.Add(prop, Tables(bind.Substring(0, i)).BindingSource, bind.Substring(i + 1), True, SWF.DataSourceUpdateMode.OnPropertyChanged)
+                    Tables(bind.Substring(0, i)).Bound.Add(c.DataBindings.Add(prop, Tables(bind.Substring(0, i)).BindingSource, bind.Substring(i + 1), True, SWF.DataSourceUpdateMode.OnPropertyChanged))
                 End If
                 panel.Controls.Add(c)
                 Items(c.Name) = c
