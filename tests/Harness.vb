@@ -3,8 +3,25 @@
 Public Module Harness
     Private ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
 
+    ' What the program starts (files, pages) goes to this log through a stand-in opener first on PATH.
+    Public ReadOnly Opened As String = IO.Path.Combine(IO.Path.GetTempPath(), "lawyer-opened.log")
+
+    Sub New()
+        Dim bin = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "lawyer-bin")).FullName
+        IO.File.WriteAllText(bin & "/xdg-open", "#!/bin/sh" & vbLf & "echo ""$1"" >> " & Opened & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & bin & "/xdg-open").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+    End Sub
+
+    Public Function Temp(name As String) As String
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), name)
+        IO.File.Delete(file)
+        Return file
+    End Function
+
     ' A new database, loaded as the program loads it.
     Public Sub Fresh()
+        IO.File.Delete(Opened)
         IO.File.Delete(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "lawyer.mdb"))
         Reload()
     End Sub
@@ -30,7 +47,11 @@ Public Module Harness
                                        Dim owner = f.GetType().GetField("owner", Hidden)?.GetValue(f)
                                        If text IsNot Nothing Then said.Add(CStr(text))
                                        If TypeOf a Is String Then
-                                           If TypeOf owner Is SWF.FileDialog Then CType(owner, SWF.FileDialog).FileName = CStr(a)
+                                           If TypeOf owner Is SWF.FileDialog Then
+                                               f.Controls.OfType(Of SWF.ComboBox).First(Function(c) c.DropDownStyle = SWF.ComboBoxStyle.DropDown).Text = CStr(a)
+                                               f.Controls.OfType(Of SWF.Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                                               Continue For
+                                           End If
                                            If TypeOf owner Is SWF.FolderBrowserDialog Then CType(owner, SWF.FolderBrowserDialog).SelectedPath = CStr(a)
                                            If owner Is Nothing Then f.Controls.OfType(Of SWF.TextBox).First().Text = CStr(a)
                                            a = SWF.DialogResult.OK

@@ -83,11 +83,12 @@ Namespace Foxtable
         End Function
     End Class
 
+    ' Opens a file, folder or page with the desktop's opener (Mono's own shell execute finds none here).
     Public Class Process
         Public File As String
 
         Public Sub Start()
-            Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo(File) With {.UseShellExecute = True})
+            Diagnostics.Process.Start("xdg-open", """" & File & """")
         End Sub
     End Class
 
@@ -96,8 +97,11 @@ Namespace Foxtable
         Public Host, Account, Password, From, [To], Title, Content As String
 
         Public Sub SendAsync()
-            Dim client As New Net.Mail.SmtpClient(Host) With {.Credentials = New Net.NetworkCredential(Account, Password)}
-            If client.PickupDirectoryLocation <> "" Then IO.Directory.CreateDirectory(client.PickupDirectoryLocation)
+            Dim settings = CType(Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp"), Net.Configuration.SmtpSection)
+            Dim client As New Net.Mail.SmtpClient(Host) With {.Credentials = New Net.NetworkCredential(Account, Password), .DeliveryMethod = settings.DeliveryMethod}
+            If client.DeliveryMethod = Net.Mail.SmtpDeliveryMethod.SpecifiedPickupDirectory Then
+                client.PickupDirectoryLocation = IO.Directory.CreateDirectory(settings.SpecifiedPickupDirectory.PickupDirectoryLocation).FullName
+            End If
             client.Send(New Net.Mail.MailMessage(From, [To], Title, Content) With {.SubjectEncoding = System.Text.Encoding.UTF8, .BodyEncoding = System.Text.Encoding.UTF8})
         End Sub
     End Class
