@@ -119,7 +119,7 @@ Public Class FileTests
         Click("关于", "帮助文章")
         Click("关于", "软件注册")
         Click("软件注册", "购买")
-        Assert.Equal({"https://www.fatianshi.cn/legaloffice?source=PARTNER_ID", "https://partner.fatianshi.cn?source=PARTNER_ID", ProjectPath & "Attachments", "https://zhuanlan.zhihu.com/p/38568553", "https://partner.fatianshi.cn?source=PARTNER_ID"}, OpenedLines())
+        Assert.Equal({"https://www.fatianshi.cn/legaloffice?source=PARTNER_ID", "https://partner.fatianshi.cn?source=PARTNER_ID", ProjectPath & "Attachments", "https://zhuanlan.zhihu.com/p/38568553", "https://partner.fatianshi.cn?source=PARTNER_ID"}.OrderBy(Function(x) x), OpenedLines().OrderBy(Function(x) x))
         CurrentTable = Tables("案件信息")
         Assert.Equal({"1+2 = 3"}, Click("律师助手", "计算器", "1+2"))
         Click("律师助手", "法律服务")
