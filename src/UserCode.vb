@@ -315,7 +315,7 @@ Public Module UserCode
         dialog.Filter = "Excel文件|*.xls"
         '点了保存按钮进入
         If dialog.ShowDialog = DialogResult.OK Then
-            Dim tb As Table = Tables("数据统计_Table1")
+            Dim tb As Table = Tables("数据统计_Table4")
             ' 创建Book对象
             Dim book As New Foxtable.XLS.Book
             ' 获取第一个工作表的引用
@@ -708,7 +708,7 @@ Public Module UserCode
         dialog.Filter = "Excel文件|*.xls"
         '点了保存按钮进入
         If dialog.ShowDialog = DialogResult.OK Then
-            Dim tb As Table = Tables("数据统计_Table1")
+            Dim tb As Table = Tables("数据统计_Table2")
             ' 创建Book对象
             Dim book As New Foxtable.XLS.Book
             ' 获取第一个工作表的引用
@@ -1991,7 +1991,7 @@ Public Module UserCode
         dialog.Filter = "Excel文件|*.xls"
         '点了保存按钮进入
         If dialog.ShowDialog = DialogResult.OK Then
-            Dim tb As Table = Tables("数据统计_Table1")
+            Dim tb As Table = Tables("数据统计_Table3")
             ' 创建Book对象
             Dim book As New Foxtable.XLS.Book
             ' 获取第一个工作表的引用

@@ -1,5 +1,5 @@
 ' Stands in for the host runtime's table builders, subtotals and charts: temporary tables registered
-' under their name in DataTables and Tables, and charts over System.Windows.Forms.DataVisualization.
+' under their name in DataTables and Tables, and charts of their points.
 Namespace Foxtable
 
     Public Enum DateGroupEnum
@@ -320,20 +320,26 @@ Namespace Foxtable.WinForm
         End Sub
     End Class
 
-    ' The chart: the series that the code describes, drawn by System.Windows.Forms.DataVisualization.
+    Public Class ChartPoint
+        Public X, Label, Legend As String
+        Public Y As Double
+    End Class
+
+    ' Stands in for the host's chart (Mono's DataVisualization draws nothing): the points the series describe,
+    ' drawn as plain bars or a pie.
     Public Class Chart
-        Inherits SWF.DataVisualization.Charting.Chart
+        Inherits SWF.Control
         Public ReadOnly SeriesList As ChartSeriesList
-        Public VisualEffect As Boolean
-        Private _source As String
+        Public ReadOnly Points As New List(Of ChartPoint)
+        Public VisualEffect, LegendVisible As Boolean
+        Public LegendCompass As CompassEnum
+        Private _source, _header As String
         Private _type As ChartTypeEnum
 
         Public Sub New()
             SeriesList = New ChartSeriesList(Me)
-            ChartAreas.Add(New SWF.DataVisualization.Charting.ChartArea)
-            Legends.Add(New SWF.DataVisualization.Charting.Legend With {.Enabled = False})
-            Width = 420
-            Height = 300
+            SetBounds(0, 0, 420, 300)
+            BackColor = Drawing.Color.White
         End Sub
 
         Public Property DataSource As String
@@ -358,52 +364,49 @@ Namespace Foxtable.WinForm
 
         Public Property HeaderText As String
             Get
-                Return If(Titles.Count = 0, "", Titles(0).Text)
+                Return _header
             End Get
             Set(value As String)
-                Titles.Clear()
-                Titles.Add(value)
+                _header = value
+                Render()
             End Set
         End Property
 
-        Public Property LegendVisible As Boolean
-            Get
-                Return Legends(0).Enabled
-            End Get
-            Set(value As Boolean)
-                Legends(0).Enabled = value
-            End Set
-        End Property
-
-        Public WriteOnly Property LegendCompass As CompassEnum
-            Set(value As CompassEnum)
-                Legends(0).Docking = CType({1, 3, 0, 2}(value), SWF.DataVisualization.Charting.Docking)
-            End Set
-        End Property
-
-        ' A pie shows one slice per series (its Y(0)); a bar chart one bar per row of DataSource.
+        ' A pie has one slice per series (its Y(0)); a bar chart one bar per row of DataSource.
         Friend Sub Render()
-            Series.Clear()
-            If _type = ChartTypeEnum.Pie Then
-                Dim pie = Series.Add("pie")
-                pie.ChartType = SWF.DataVisualization.Charting.SeriesChartType.Pie
-                For Each s In SeriesList
-                    If Not s.Y.Values.ContainsKey(0) Then Continue For
-                    Dim p = pie.Points(pie.Points.AddY(s.Y(0)))
-                    p.LegendText = s.Text
-                    p.Label = s.DataLabelText
-                Next
-                Return
-            End If
+            Points.Clear()
             For Each s In SeriesList
-                Dim bars = Series.Add("s" & Series.Count)
-                bars.ChartType = SWF.DataVisualization.Charting.SeriesChartType.Column
-                bars.LegendText = s.Text
-                bars.Label = If(s.DataLabelText, "").Replace("{#YVAL}", "#VALY")
-                If _source = "" OrElse s.Y.DataField = "" OrElse Not DataTables.ContainsKey(_source) Then Continue For
-                For Each r In DataTables(_source).DataRows
-                    bars.Points.AddXY(If(s.X.DataField = "", "", r(s.X.DataField)), r(s.Y.DataField))
-                Next
+                If _type = ChartTypeEnum.Pie Then
+                    If s.Y.Values.ContainsKey(0) Then Points.Add(New ChartPoint With {.Y = s.Y(0), .Label = s.DataLabelText, .Legend = s.Text})
+                ElseIf _source <> "" AndAlso s.Y.DataField <> "" AndAlso DataTables.ContainsKey(_source) Then
+                    For Each r In DataTables(_source).DataRows
+                        Points.Add(New ChartPoint With {.X = CStr(r(s.X.DataField)), .Y = CDbl(r(s.Y.DataField)), .Label = If(s.DataLabelText, "").Replace("{#YVAL}", CStr(r(s.Y.DataField)))})
+                    Next
+                End If
+            Next
+            Invalidate()
+        End Sub
+
+        Protected Overrides Sub OnPaint(e As SWF.PaintEventArgs)
+            Dim g = e.Graphics
+            g.DrawString(_header, Font, Drawing.Brushes.Black, 4, 4)
+            Dim total = Points.Sum(Function(p) Math.Abs(p.Y)), top = Points.Select(Function(p) p.Y).DefaultIfEmpty(0).Max()
+            Dim angle As Single = 0
+            For i = 0 To Points.Count - 1
+                Dim p = Points(i)
+                Dim brush As New Drawing.SolidBrush(Drawing.Color.FromArgb(60 + 70 * (i Mod 3), 90 + 50 * (i Mod 4), 200 - 30 * (i Mod 5)))
+                If _type = ChartTypeEnum.Pie Then
+                    Dim sweep = CSng(If(total = 0, 0, 360 * Math.Abs(p.Y) / total))
+                    g.FillPie(brush, 10, 24, Height - 34, Height - 34, angle, sweep)
+                    g.FillRectangle(brush, Height, 30 + 18 * i, 12, 12)
+                    g.DrawString(p.Legend & " " & p.Label, Font, Drawing.Brushes.Black, Height + 16, 28 + 18 * i)
+                    angle += sweep
+                Else
+                    Dim w = (Width - 20) \ Math.Max(Points.Count, 1), h = CInt(If(top <= 0, 0, (Height - 60) * p.Y / top))
+                    g.FillRectangle(brush, 10 + i * w + 2, Height - 20 - h, w - 4, h)
+                    g.DrawString(p.Label, Font, Drawing.Brushes.Black, 10 + i * w, Height - 36 - h)
+                    g.DrawString(p.X, Font, Drawing.Brushes.Black, 10 + i * w, Height - 18)
+                End If
             Next
         End Sub
     End Class
