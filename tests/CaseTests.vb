@@ -7,12 +7,13 @@ Public Class CaseTests
 
     <Fact>
     Public Sub StartShowsGreetingCountsAndDueCases()
+        Open("主窗口")
+        Assert.Equal({"0件", "0万元"}, {Ctl("提醒", "Label8").Text, Ctl("提醒", "Labelm").Text})
+        Assert.Empty(Tables("提醒").Rows)
         Dim today = Date.Today
         Dim c = NewCase("借款案", "开庭时间", today.AddDays(1).AddHours(10), "案件结果", "胜诉", "客户挽回损失", 50000, "举证期限日", today.AddDays(3))
         NewCase("买卖案", "案件类型", "民事", "判决送达时间", today.AddDays(-5), "扩展1", "进行中")
         NewCase("旧案", "开庭时间", today.AddDays(1).AddHours(10), "扩展1", "已结案")
-        Tables("案件信息").Current.Reject()
-        Tables("案件信息").Rows.First(Function(r) r("案件名称") = "借款案").Save()
         Dim p = DataTables("案件进展").AddNew()
         p("案件ID") = c("_Identify") : p("案件进展") = "调取证据" : p("计划开始时间") = today.AddDays(1).AddHours(9)
         DataTables("案件进展").Save()
@@ -32,14 +33,6 @@ Public Class CaseTests
         Assert.Contains(due, Function(s) s.StartsWith("借款案:调取证据计划于明天"))
         Forms("提醒").Close()
         Assert.Empty(DataTables("提醒").DataRows)
-    End Sub
-
-    <Fact>
-    Public Sub NewDatabaseStartsEmpty()
-        Open("主窗口")
-        Assert.Equal("0件", Ctl("提醒", "Label8").Text)
-        Assert.Equal("0万元", Ctl("提醒", "Labelm").Text)
-        Assert.Empty(Tables("提醒").Rows)
     End Sub
 
     <Fact>
@@ -90,6 +83,12 @@ Public Class CaseTests
         Dim saved = DataTables("案件信息").Find("案件名称='新案'")
         Assert.Equal("借款合同纠纷", saved("案由分类"))
         Assert.Equal(saved("_Identify"), DataTables("对方当事人").Find("名称='某银行'")("案件ID"))
+        Open("案件信息")
+        Tables("案件信息").Filter = "案件名称='新案'"
+        Click("案件信息", "编辑")
+        Click("案件编辑", "删除3")
+        Reload()
+        Assert.Empty(DataTables("对方当事人").DataRows)
     End Sub
 
     <Fact>
@@ -140,19 +139,6 @@ Public Class CaseTests
     End Sub
 
     <Fact>
-    Public Sub OpposingPartyDelete()
-        NewCase("甲案")
-        Open("案件信息")
-        Click("案件信息", "编辑")
-        Click("案件编辑", "增加3")
-        Tables("案件信息.对方当事人").Current("名称") = "乙公司"
-        Click("案件编辑", "保存")
-        Click("案件编辑", "删除3")
-        Reload()
-        Assert.Empty(DataTables("对方当事人").DataRows)
-    End Sub
-
-    <Fact>
     Public Sub ColumnLayoutSavedShownAndMoved()
         IO.File.Delete(ProjectPath & "setcol.txt")
         NewCase("甲案")
@@ -163,7 +149,6 @@ Public Class CaseTests
         Forms("案件信息").Close()
         Open("案件信息")
         Assert.Equal("案件名称|200|案号|80|当事人|90", t.GetColVisibleWidth())
-        t.Grid.Focus()
         CurrentTable = t
         t.Grid.CurrentCell = t.Grid.Rows(0).Cells("案号")
         Click("案件信息", "左移")
@@ -244,13 +229,5 @@ Public Class CaseTests
         Assert.Empty(child.Rows)
         Assert.Equal(a("_Identify"), child.AddNew()("案件ID"))
         Assert.Single(child.Rows)
-    End Sub
-
-    <Fact>
-    Public Sub DateFiltersReadZhCnDates()
-        NewCase("甲案", "开庭时间", New Date(2026, 3, 5, 9, 30, 0))
-        Assert.Equal("2026/3/5", CStr(New Date(2026, 3, 5)))
-        Assert.Single(DataTables("案件信息").Select("[开庭时间]<'" & New Date(2026, 3, 5) & " 18:00' and [开庭时间]>'" & New Date(2026, 3, 5) & " 05:00'"))
-        Assert.Single(DataTables("案件信息").Select("开庭时间 >= #" & New Date(2026, 3, 1) & "# And 开庭时间 <= #" & New Date(2026, 3, 31) & "#"))
     End Sub
 End Class

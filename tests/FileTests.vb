@@ -91,21 +91,15 @@ Public Class FileTests
 
     <Fact>
     Public Sub MailCaseWithItsProgress()
-        Dim folder = IO.Directory.CreateDirectory("/tmp/lawyer-mail").FullName
-        For Each f In IO.Directory.GetFiles(folder)
-            IO.File.Delete(f)
-        Next
         Dim c = NewCase("甲案")
         Dim p = DataTables("案件进展").AddNew()
         p("案件ID") = c("_Identify") : p("案件进展") = "立案"
         Open("案件信息")
         Click("案件信息", "发送邮件", SWF.DialogResult.Cancel)
-        Assert.Empty(IO.Directory.GetFiles(folder))
+        Assert.Empty(IO.Directory.GetFiles(MailFolder))
         Click("案件信息", "发送邮件", "client@example.com")
-        Dim mail = IO.File.ReadAllText(IO.Directory.GetFiles(folder).Single())
-        Assert.Contains("client@example.com", mail)
-        Dim body = mail.Substring(mail.IndexOf(vbCrLf & vbCrLf) + 4)
-        Assert.Contains("【立案】", Text.Encoding.UTF8.GetString(Convert.FromBase64String(body)))
+        Assert.Contains("client@example.com", Mail())
+        Assert.Contains("【立案】", Mail())
     End Sub
 
     <Fact>

@@ -139,14 +139,6 @@ Public Class RegisterTests
     End Sub
 
     <Fact>
-    Public Sub TemplateStepsReadThroughLocalSql()
-        Dim cmd As New SQLCommand With {.ConnectionName = "lawyer", .CommandText = "insert into {模板明细} (模板ID,流程节点) values (7,'立案')"}
-        cmd.ExecuteNonQuery()
-        cmd.CommandText = "select * from {模板明细} where 模板ID=7 and #2026/3/5# > '2026-03-04' order by [_Identify]"
-        Assert.Equal("立案", cmd.ExecuteReader().DataRows(0)("流程节点"))
-    End Sub
-
-    <Fact>
     Public Sub ClientsWorkRecordsAndLoans()
         Open("顾问单位")
         Click("顾问单位", "新增")

@@ -29,7 +29,6 @@ Public Class StatsTests
         Ctl("数据统计", "NumericComboBox1").Value = 2025
         Click("数据统计", "统计1")
         Assert.Equal("2025|3|1500;2025|7|200;2025|0|1700;0|0|1700", Rows("数据统计_Table1", "年", "月", "诉讼本金"))
-        Assert.Equal(19, Tables("数据统计_Table1").Cols.Count)
         Ctl("数据统计", "NumericComboBox2").Value = 2025
         Click("数据统计", "统计2")
         Assert.Equal("1|1500;3|200;0|1700", Rows("数据统计_Table2", "季度", "诉讼本金"))

@@ -383,7 +383,8 @@ Namespace Foxtable
                                                         If Not Applying Then ColList = ColList.OrderBy(Function(c) If(g.Columns.Contains(c.Name), g.Columns(c.Name).DisplayIndex, 0)).ToList()
                                                     End Sub
             AddHandler g.ColumnWidthChanged, Sub(s, e)
-                                                 If Not Applying Then ColList.First(Function(c) c.Name = e.Column.Name).Width = e.Column.Width
+                                                 Dim c = ColList.FirstOrDefault(Function(x) x.Name = e.Column.Name)
+                                                 If c IsNot Nothing AndAlso Not Applying Then c.Width = e.Column.Width
                                              End Sub
         End Sub
 

@@ -27,7 +27,7 @@ Namespace Foxtable
             Dim p As New Data.Common.DbConnectionStringBuilder With {.ConnectionString = connectionString}
             Dim b As New MySqlConnector.MySqlConnectionStringBuilder With {
                 .Server = Configuration.ConfigurationManager.AppSettings(CStr(p("Data Source"))),
-                .Database = CStr(p("Initial Catalog")), .UserID = CStr(p("User ID")), .Password = CStr(p("Password")), .ConnectionTimeout = 3}
+                .Database = CStr(p("Initial Catalog")), .UserID = CStr(p("User ID")), .Password = CStr(p("Password")), .ConnectionTimeout = 3, .Pooling = False}
             Dim cn As New MySqlConnector.MySqlConnection(b.ConnectionString)
             cn.Open()
             Using cmd = cn.CreateCommand()
