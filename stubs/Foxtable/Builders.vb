@@ -3,7 +3,6 @@
 Namespace Foxtable
 
     Public Enum DateGroupEnum
-        None
         Year
         Quarter
         Month
@@ -21,9 +20,6 @@ Namespace Foxtable
 
     Public Enum CompassEnum
         East
-        West
-        North
-        South
     End Enum
 
     Public Class DataTableBuilder
@@ -398,8 +394,8 @@ Namespace Foxtable.WinForm
                 If _type = ChartTypeEnum.Pie Then
                     Dim sweep = CSng(If(total = 0, 0, 360 * Math.Abs(p.Y) / total))
                     g.FillPie(brush, 10, 24, Height - 34, Height - 34, angle, sweep)
-                    g.FillRectangle(brush, Height, 30 + 18 * i, 12, 12)
-                    g.DrawString(p.Legend & " " & p.Label, Font, Drawing.Brushes.Black, Height + 16, 28 + 18 * i)
+                    If LegendVisible Then g.FillRectangle(brush, Height, 30 + 18 * i, 12, 12)
+                    g.DrawString(If(LegendVisible, p.Legend & " ", "") & p.Label, Font, Drawing.Brushes.Black, Height + 16, 28 + 18 * i)
                     angle += sweep
                 Else
                     Dim w = (Width - 20) \ Math.Max(Points.Count, 1), h = CInt(If(top <= 0, 0, (Height - 60) * p.Y / top))
