@@ -6,7 +6,7 @@ Public Class FileTests
     End Sub
 
     Private Shared Function OpenedLines() As String()
-        Threading.Thread.Sleep(300)
+        Threading.Thread.Sleep(1000)
         Return If(IO.File.Exists(Opened), IO.File.ReadAllLines(Opened), {})
     End Function
 
