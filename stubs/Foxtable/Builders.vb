@@ -98,18 +98,17 @@ Namespace Foxtable
             Next
             Dim rows = Source.Base.Select(Filter)
             Dim sets = rows.GroupBy(Function(r) String.Join(ChrW(1), Groups.Select(Function(g) Key(g, r)))).OrderBy(Function(x) Groups.Select(Function(g) Key(g, x.First())).ToList(), Comparer(Of List(Of Object)).Create(AddressOf CompareKeys))
-            Dim previous As SD.DataRow = Nothing
-            For Each grp In sets
-                If Subtotal AndAlso Groups.Count > 1 AndAlso previous IsNot Nothing AndAlso Not Equals(Key(Groups(0), previous), Key(Groups(0), grp.First())) Then AddTotal(rows.Where(Function(r) Equals(Key(Groups(0), r), Key(Groups(0), previous))), Key(Groups(0), previous))
-                Dim n = Result.NewRow()
-                For Each g In Groups
-                    n(g.Name) = If(Key(g, grp.First()), DBNull.Value)
+            For Each level In sets.GroupBy(Function(x) Key(Groups(0), x.First()))
+                For Each grp In level
+                    Dim n = Result.NewRow()
+                    For Each g In Groups
+                        n(g.Name) = If(Key(g, grp.First()), DBNull.Value)
+                    Next
+                    SetTotals(n, grp)
+                    Result.Rows.Add(n)
                 Next
-                SetTotals(n, grp)
-                Result.Rows.Add(n)
-                previous = grp.First()
+                If Subtotal AndAlso Groups.Count > 1 Then AddTotal(level.SelectMany(Function(x) x), level.Key)
             Next
-            If Subtotal AndAlso Groups.Count > 1 AndAlso previous IsNot Nothing Then AddTotal(rows.Where(Function(r) Equals(Key(Groups(0), r), Key(Groups(0), previous))), Key(Groups(0), previous))
             If Subtotal Then AddTotal(rows, Nothing)
             MyBase.Build()
         End Sub
@@ -168,7 +167,8 @@ Namespace Foxtable
             For Each g In HGroups
                 Result.Columns.Add(g.Name)
             Next
-            Dim heads = data.Rows.Cast(Of SD.DataRow).Select(Function(r) String.Join("_", VGroups.Select(Function(g, i) String.Format(g.Name, r("v" & i))))).Distinct().ToList()
+            Dim headOf = Function(r As SD.DataRow) String.Join("_", VGroups.Select(Function(g, i) String.Format(g.Name, r("v" & i))))
+            Dim heads = data.Rows.Cast(Of SD.DataRow).Select(headOf).Distinct().ToList()
             If HorizontalTotal Then heads.Add("合计")
             For Each h In heads
                 For Each t In Totals
@@ -184,7 +184,7 @@ Namespace Foxtable
                         n(i) = hkey(i)
                     Next
                 End If
-                Dim head = String.Join("_", VGroups.Select(Function(g, i) String.Format(g.Name, r("v" & i))))
+                Dim head = headOf(r)
                 For i = 0 To Totals.Count - 1
                     Dim v = If(r("t" & i) Is DBNull.Value, 0, CDbl(r("t" & i)))
                     n(head & "_" & Totals(i).Name) = CDbl(n(head & "_" & Totals(i).Name)) + v

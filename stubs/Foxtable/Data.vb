@@ -32,8 +32,15 @@ Namespace Foxtable
             Dim r = Base.NewRow()
             If Base.Columns.Contains("_Identify") Then
                 If NextId < 0 Then
-                    NextId = If(Base.Compute("Max(_Identify)", "") Is DBNull.Value, 0, CInt(Base.Compute("Max(_Identify)", "")))
-                    If InDb Then NextId = Math.Max(NextId, CInt(Sql("SELECT IFNULL(MAX(seq),0) FROM sqlite_sequence WHERE name='" & Name & "'").Rows(0)(0)))
+                    Dim max = Base.Compute("Max(_Identify)", "")
+                    NextId = If(max Is DBNull.Value, 0, CInt(max))
+                    If InDb Then
+                        Using cn = OpenDb(), cmd = cn.CreateCommand()
+                            cmd.CommandText = "SELECT IFNULL(MAX(seq),0) FROM sqlite_sequence WHERE name=@name"
+                            cmd.Parameters.AddWithValue("@name", Name)
+                            NextId = Math.Max(NextId, CInt(cmd.ExecuteScalar()))
+                        End Using
+                    End If
                 End If
                 NextId += 1
                 r("_Identify") = NextId
@@ -140,7 +147,7 @@ Namespace Foxtable
                 If value Is Nothing OrElse (TypeOf value Is String AndAlso CStr(value) = "" AndAlso Base.Table.Columns(column).DataType IsNot GetType(String)) Then value = DBNull.Value
                 Base(column) = value
                 For Each t In Tables.Values
-                    If t.DataTable IsNot Nothing AndAlso t.DataTable.Base Is Base.Table AndAlso t.Current IsNot Nothing AndAlso t.Current.Base Is Base Then t.Bound.ForEach(Sub(b) b.ReadValue())
+                    If t.Current?.Base Is Base Then t.Bound.ForEach(Sub(b) b.ReadValue())
                 Next
             End Set
         End Property

@@ -87,13 +87,14 @@ Namespace Foxtable
                 Dim c As SWF.Control = Nothing
                 Dim caption = el.GetAttribute("Caption")
                 Dim bind = el.GetAttribute("Bind")
+                If caption = "" Then caption = bind.Substring(bind.LastIndexOf("."c) + 1)
                 Dim handler = el.GetAttribute("Click") & el.GetAttribute("ValueChanged") & el.GetAttribute("AfterSelect")
                 Select Case el.Name
                     Case "Label" : c = New SWF.Label With {.AutoSize = True, .Text = caption}
                     Case "TextBox" : c = New WinForm.TextBox
                     Case "NumericComboBox" : c = New WinForm.NumericComboBox
                     Case "ComboBox" : c = New WinForm.ComboBox With {.ComboList = el.GetAttribute("List")}
-                    Case "CheckBox" : c = New SWF.CheckBox With {.Text = If(caption = "", bind.Substring(bind.LastIndexOf("."c) + 1), caption)}
+                    Case "CheckBox" : c = New SWF.CheckBox With {.Text = caption}
                     Case "DropBox" : c = New WinForm.DropBox With {.DropDownForm = Forms(el.GetAttribute("DropDownForm"))}
                     Case "WebBrowser" : c = New WinForm.WebBrowser
                     Case "Chart" : c = New WinForm.Chart
@@ -127,13 +128,13 @@ Namespace Foxtable
                         c = g
                 End Select
                 c.Name = el.GetAttribute("Name")
-                If (caption <> "" OrElse bind <> "") AndAlso (TypeOf c Is SWF.TextBoxBase OrElse TypeOf c Is SWF.ComboBox OrElse TypeOf c Is SWF.DateTimePicker) Then
-                    panel.Controls.Add(New SWF.Label With {.AutoSize = True, .Text = If(caption = "", bind.Substring(bind.LastIndexOf("."c) + 1), caption), .Margin = New SWF.Padding(3, 8, 0, 0)})
+                If caption <> "" AndAlso (TypeOf c Is SWF.TextBoxBase OrElse TypeOf c Is SWF.ComboBox OrElse TypeOf c Is SWF.DateTimePicker) Then
+                    panel.Controls.Add(New SWF.Label With {.AutoSize = True, .Text = caption, .Margin = New SWF.Padding(3, 8, 0, 0)})
                 End If
                 If bind <> "" Then
-                    Dim i = bind.LastIndexOf("."c)
+                    Dim table = Tables(bind.Substring(0, bind.LastIndexOf("."c)))
                     Dim prop = If(TypeOf c Is SWF.CheckBox, "Checked", If(TypeOf c Is SWF.DateTimePicker, "Value", "Text"))
-                    Tables(bind.Substring(0, i)).Bound.Add(c.DataBindings.Add(prop, Tables(bind.Substring(0, i)).BindingSource, bind.Substring(i + 1), True, SWF.DataSourceUpdateMode.OnPropertyChanged))
+                    table.Bound.Add(c.DataBindings.Add(prop, table.BindingSource, bind.Substring(bind.LastIndexOf("."c) + 1), True, SWF.DataSourceUpdateMode.OnPropertyChanged))
                 End If
                 panel.Controls.Add(c)
                 Items(c.Name) = c
