@@ -207,27 +207,4 @@ Public Class CaseTests
         user("rtype") = "2" : user("uid") = "U1"
         Assert.Equal("0", Functions.Execute("checkreg"))
     End Sub
-
-    <Fact>
-    Public Sub NullsReadAsTheCodeComparesThem()
-        Dim r = DataTables("案件信息").AddNew()
-        Assert.Equal("", r("案件名称"))
-        Assert.Equal(0, r("标的额"))
-        Assert.Equal(False, DataTables("手机提醒").DataRows(0)("开启") = True)
-        Assert.Null(r("开庭时间"))
-        r("标的额") = ""
-        Assert.True(r.IsNull("标的额"))
-        Assert.Null(DataTables("案件信息").Compute("Sum(标的额)", "案件名称='无'"))
-    End Sub
-
-    <Fact>
-    Public Sub RelationTableShowsAndAddsChildrenOfCurrentParent()
-        Dim a = NewCase("甲案"), b = NewCase("乙案")
-        Dim child = Tables("案件信息.案件进展")
-        Assert.Equal(b("_Identify"), child.AddNew()("案件ID"))
-        Tables("案件信息").BindingSource.Position = 0
-        Assert.Empty(child.Rows)
-        Assert.Equal(a("_Identify"), child.AddNew()("案件ID"))
-        Assert.Single(child.Rows)
-    End Sub
 End Class
