@@ -76,12 +76,23 @@ Public Class CaseTests
         Ctl("案件编辑", "案件名称").Text = "新案"
         Assert.Equal({"请输入被告借款人!"}, Click("案件编辑", "保存"))
         Ctl("案件编辑", "当事人").Text = "李四"
+        Ctl("案件编辑", "受理日期").Value = New Date(2026, 1, 10)
+        Ctl("案件编辑", "开庭时间").Value = New Date(2026, 2, 1, 9, 0, 0)
         Click("案件编辑", "增加3")
         Tables("案件信息.对方当事人").Current("名称") = "某银行"
         Assert.Equal({"保存成功!"}, Click("案件编辑", "保存"))
+        Click("案件信息", "新增")
+        Assert.Equal(DBNull.Value, Ctl("案件编辑", "开庭时间").Value)
+        Ctl("案件编辑", "案件名称").Text = "乙案"
+        Ctl("案件编辑", "当事人").Text = "林某"
+        Ctl("案件编辑", "受理日期").Value = New Date(2026, 5, 20)
+        Ctl("案件编辑", "开庭时间").Value = New Date(2026, 2, 1, 9, 0, 0)
+        Ctl("案件编辑", "法官").Text = "刘法官"
+        Assert.Equal({"保存成功!"}, Click("案件编辑", "保存"))
         Reload()
         Dim saved = DataTables("案件信息").Find("案件名称='新案'")
-        Assert.Equal("借款合同纠纷", saved("案由分类"))
+        Assert.Equal("借款合同纠纷|", saved("案由分类") & "|" & saved("法官"))
+        Assert.Equal(saved("开庭时间"), DataTables("案件信息").Find("法官='刘法官'")("开庭时间"))
         Assert.Equal(saved("_Identify"), DataTables("对方当事人").Find("名称='某银行'")("案件ID"))
         Open("案件信息")
         Tables("案件信息").Filter = "案件名称='新案'"
@@ -113,6 +124,8 @@ Public Class CaseTests
         NewCase("甲案")
         Open("案件信息")
         Click("案件信息", "编辑")
+        Forms("案件编辑").Close()
+        Click("案件信息", "编辑")
         Click("案件编辑", "增加1")
         Assert.Equal({"案件进展不允许为空!"}, Click("案件编辑", "保存1"))
         Tables("案件信息.案件进展").Current("案件进展") = "立案"
@@ -120,6 +133,7 @@ Public Class CaseTests
         Tables("案件信息.案件进展").Current("案件进展") = "开庭"
         Assert.Equal({"保存成功!"}, Click("案件编辑", "保存1"))
         Assert.Equal({"案件进展已删除!"}, Click("案件编辑", "删除1"))
+        Assert.Equal(1, Tables("案件信息.案件进展").Grid.Rows.Count)
         Reload()
         Assert.Equal({"立案"}, DataTables("案件进展").DataRows.Select(Function(r) CStr(r("案件进展"))))
     End Sub
@@ -138,6 +152,10 @@ Public Class CaseTests
         Assert.Equal(1000.0, DataTables("收回案件款").Compute("Sum(收回本金)", "案件ID=" & c("_Identify")))
     End Sub
 
+    Private Shared Function Shown(t As Table) As String
+        Return String.Join("|", t.Grid.Columns.Cast(Of SWF.DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).Select(Function(c) c.Name))
+    End Function
+
     <Fact>
     Public Sub ColumnLayoutSavedShownAndMoved()
         IO.File.Delete(ProjectPath & "setcol.txt")
@@ -149,13 +167,15 @@ Public Class CaseTests
         Forms("案件信息").Close()
         Open("案件信息")
         Assert.Equal("案件名称|200|案号|80|当事人|90", t.GetColVisibleWidth())
+        Assert.Equal("案件名称|案号|当事人", Shown(t))
+        Assert.Equal("计划完成时间", Shown(Tables("案件信息_Table2")).Split("|"c)(4))
         CurrentTable = t
         t.Grid.CurrentCell = t.Grid.Rows(0).Cells("案号")
         Click("案件信息", "左移")
-        Assert.StartsWith("案号|80|案件名称|200", t.GetColVisibleWidth())
+        Assert.Equal("案号|案件名称|当事人", Shown(t))
         Click("案件信息", "右移")
         Click("案件信息", "右移")
-        Assert.StartsWith("案件名称|200|当事人|90|案号|80", t.GetColVisibleWidth())
+        Assert.Equal("案件名称|当事人|案号", Shown(t))
         Click("案件信息", "显示列")
         Assert.Equal(t.Cols.Count, t.GetColVisibleWidth().Split("|"c).Length \ 2)
         IO.File.Delete(ProjectPath & "setcol.txt")

@@ -264,6 +264,20 @@ Namespace Foxtable
                                                                                       Added.Clear()
                                                                                       ApplyFilter()
                                                                                   End Sub
+            AddHandler BindingSource.ListChanged, AddressOf FollowMovedRow
+        End Sub
+
+        ' The position stays on its row when the view re-sorts (Mono's BindingSource keeps the index).
+        Private Sub FollowMovedRow(sender As Object, e As ComponentModel.ListChangedEventArgs)
+            If e.ListChangedType <> ComponentModel.ListChangedType.ItemMoved Then Return
+            Dim p = BindingSource.Position
+            If e.OldIndex = p Then
+                BindingSource.Position = e.NewIndex
+            ElseIf e.OldIndex < p AndAlso e.NewIndex >= p Then
+                BindingSource.Position = p - 1
+            ElseIf e.OldIndex > p AndAlso e.NewIndex <= p Then
+                BindingSource.Position = p + 1
+            End If
         End Sub
 
         Public Property DataSource As DataTable
@@ -395,17 +409,25 @@ Namespace Foxtable
                                              End Sub
         End Sub
 
+        ' A closed form's grid lets go of the table.
+        Friend Sub Detach(g As SWF.DataGridView)
+            Applying = True
+            g.DataSource = Nothing
+            Applying = False
+        End Sub
+
         Friend Sub ApplyCols()
             If Grid Is Nothing OrElse Grid.IsDisposed Then Return
             Applying = True
             For Each gc As SWF.DataGridViewColumn In Grid.Columns
                 If gc.Name.StartsWith("_") Then gc.Visible = False
             Next
+            ' Mono re-sorts the columns at each DisplayIndex and places ties either way: each goes last in turn.
             For i = 0 To ColList.Count - 1
                 Dim c = ColList(i)
                 If Not Grid.Columns.Contains(c.Name) Then Continue For
                 With Grid.Columns(c.Name)
-                    .DisplayIndex = i
+                    .DisplayIndex = Grid.Columns.Count + i
                     .Visible = c.Visible
                     .Width = c.Width
                     .HeaderText = c.Caption

@@ -124,6 +124,7 @@ Namespace Foxtable
                             Tables(t.Name) = t
                         End If
                         t.Attach(g)
+                        AddHandler Window.FormClosed, Sub() t.Detach(g)
                         grids.Add(t)
                         c = g
                 End Select
@@ -217,16 +218,44 @@ Namespace Foxtable.WinForm
 
     Public Class DateTimePicker
         Inherits SWF.DateTimePicker
+        Private Blank As Boolean
 
-        ' A null date from the binding leaves the picker as it is.
+        ' A null date shows blank; a date set or picked there is the value, even the one it hid.
         Public Shadows Property Value As Object
             Get
-                Return MyBase.Value
+                Return If(Blank, CObj(DBNull.Value), MyBase.Value)
             End Get
             Set(value As Object)
-                If TypeOf value Is Date Then MyBase.Value = CDate(value)
+                If Not TypeOf value Is Date Then
+                    ShowBlank(True)
+                ElseIf Blank AndAlso MyBase.Value = CDate(value) Then
+                    OnValueChanged(EventArgs.Empty)
+                Else
+                    MyBase.Value = CDate(value)
+                End If
             End Set
         End Property
+
+        Private Sub ShowBlank(blank As Boolean)
+            Me.Blank = blank
+            CustomFormat = If(blank, " ", "yyyy-MM-dd HH:mm")
+            Invalidate()
+        End Sub
+
+        Protected Overrides Sub OnValueChanged(e As EventArgs)
+            ShowBlank(False)
+            MyBase.OnValueChanged(e)
+        End Sub
+
+        ' A blank picker that is opened or typed into takes the date it then shows (Mono raises no CloseUp).
+        Public Sub New()
+            AddHandler DropDown, Sub() If Blank Then OnValueChanged(EventArgs.Empty)
+        End Sub
+
+        Protected Overrides Sub OnKeyPress(e As SWF.KeyPressEventArgs)
+            If Blank Then OnValueChanged(e)
+            MyBase.OnKeyPress(e)
+        End Sub
     End Class
 
     ' A text box whose click opens its drop-down form; that form's DropDownBox is this box.
