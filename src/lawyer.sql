@@ -169,7 +169,7 @@ CREATE TABLE [工作记录] (
     [工作内容] TEXT,
     [开始时间] DATETIME,
     [结束时间] DATETIME,
-    [工作时长] INTEGER,
+    [工作时长] REAL,
     [收费金额] REAL
 );
 

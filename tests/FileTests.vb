@@ -12,7 +12,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub ExportCasesWritesCaptionsRowsAndDates()
-        NewCase("甲案", "受理日期", New Date(2026, 3, 5), "标的额", 1000)
+        NewCase("甲案", "判决送达时间", New Date(2026, 4, 6))
         Open("案件信息")
         Dim file = Temp("cases.xls")
         Click("案件信息", "导出", SWF.DialogResult.Cancel)
@@ -21,7 +21,7 @@ Public Class FileTests
         Dim sheet = New XLS.Book(file).Sheets(0)
         Assert.Equal({"案号", "案件名称"}, {sheet(0, 0).Text, sheet(0, 1).Text})
         Assert.Equal("甲案", sheet(1, 1).Text)
-        Assert.Equal("2026-03-05", sheet(1, Tables("案件信息").Cols("受理日期").Index).Text)
+        Assert.Equal("2026-04-06", sheet(1, Tables("案件信息").Cols("判决送达时间").Index).Text)
         Assert.Equal("", sheet(2, 1).Text)
     End Sub
 
@@ -35,16 +35,16 @@ Public Class FileTests
             sheet(i, 5).Value = "当事人" & i
             sheet(i, 6).Value = "2025-06-0" & i
             sheet(i, 11).Value = 1000 * i
-            sheet(i, 42).Value = If(i = 1, 300, 0)
+            sheet(i, 42).Value = If(i = 2, 300, 0)
         Next
         book.Save(file)
         Open("案件信息")
         Assert.Equal({"共导入【2】条数据"}, Click("案件信息", "导入", file))
         Reload()
-        Dim first = DataTables("案件信息").Find("案件名称='导入案1'")
-        Assert.Equal(New Date(2025, 6, 1), first("受理日期"))
-        Assert.Equal(2000.0, DataTables("案件信息").Find("案件名称='导入案2'")("标的额"))
-        Assert.Equal(300.0, DataTables("收回案件款").Find("案件ID=" & first("_Identify"))("收回本金"))
+        Dim second = DataTables("案件信息").Find("案件名称='导入案2'")
+        Assert.Equal(New Date(2025, 6, 2), second("受理日期"))
+        Assert.Equal(2000.0, second("标的额"))
+        Assert.Equal(300.0, DataTables("收回案件款").Find("案件ID=" & second("_Identify"))("收回本金"))
         Assert.Single(DataTables("收回案件款").DataRows)
     End Sub
 
@@ -86,7 +86,7 @@ Public Class FileTests
         Click("人损赔偿", "赔偿报表")
         Dim sheet = New XLS.Book(ProjectPath & "Reports/人身损害赔偿.xls").Sheets(0)
         Assert.Equal({"", "王五", "1234.5"}, {sheet(0, 1).Text, sheet(1, 1).Text, sheet(5, 1).Text})
-        Assert.Contains(ProjectPath & "Reports\人身损害赔偿.xls", OpenedLines())
+        Assert.Contains(ProjectPath & "Reports/人身损害赔偿.xls", OpenedLines())
     End Sub
 
     <Fact>
@@ -116,6 +116,8 @@ Public Class FileTests
         Assert.Equal({"https://www.fatianshi.cn/legaloffice?source=PARTNER_ID", "https://partner.fatianshi.cn?source=PARTNER_ID", ProjectPath & "Attachments", "https://zhuanlan.zhihu.com/p/38568553", "https://partner.fatianshi.cn?source=PARTNER_ID"}.OrderBy(Function(x) x), OpenedLines().OrderBy(Function(x) x))
         CurrentTable = Tables("案件信息")
         Assert.Equal({"1+2 = 3"}, Click("律师助手", "计算器", "1+2"))
+        Assert.StartsWith("算式有误", Click("律师助手", "计算器", "12*(3").Single())
+        Click("律师助手", "计算器", "")
         Click("律师助手", "法律服务")
         Assert.Equal("https://partner.fatianshi.cn?source=PARTNER_ID", Ctl("法律服务", "webbrowser1").Address)
         Click("律师助手", "使用帮助")

@@ -154,7 +154,7 @@ Public Class RegisterTests
         Ctl("工作记录编辑", "TextBox3").Text = "合同审查"
         Ctl("工作记录编辑", "开始时间").Value = New Date(2026, 3, 5, 9, 0, 0)
         Ctl("工作记录编辑", "结束时间").Value = New Date(2026, 3, 5, 10, 30, 0)
-        Assert.Equal(90, Tables("顾问单位.工作记录").Current("工作时长"))
+        Assert.Equal(90.0, Tables("顾问单位.工作记录").Current("工作时长"))
         Assert.Equal({"保存成功!"}, Click("工作记录编辑", "保存"))
         Click("顾问单位", "新增2")
         Assert.Equal({"请输入【贷款方】"}, Click("贷款案件编辑", "保存"))

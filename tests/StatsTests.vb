@@ -56,23 +56,24 @@ Public Class StatsTests
     Public Sub ClientReportHoursFeesChartsAndCrossTable()
         Dim client = Tables("顾问单位").AddNew()
         client("单位名称") = "甲公司" : client("顾问费") = 1000
-        For Each w In {New Object() {"咨询", 1, 60, 100}, New Object() {"诉讼代理", 2, 120, 200}}
+        For Each w In {New Object() {"咨询", New Date(2026, 1, 5), 90, 100}, New Object() {"诉讼代理", New Date(2025, 12, 5), 150, 200}}
             Dim r = Tables("顾问单位.工作记录").AddNew()
-            r("事务类型") = w(0) : r("开始时间") = New Date(Date.Today.Year, CInt(w(1)), 5, 9, 0, 0) : r("工作时长") = w(2) : r("收费金额") = w(3)
+            r("事务类型") = w(0) : r("开始时间") = w(1) : r("工作时长") = w(2) : r("收费金额") = w(3)
         Next
         DataTables("顾问单位").Save()
         DataTables("工作记录").Save()
         Open("顾问单位")
         Click("顾问单位", "顾问报表")
         Assert.Equal("顾问单位:  甲公司", Ctl("顾问报表", "Label1").Text)
+        Ctl("顾问报表", "DateTimePicker1").Value = New Date(2025, 12, 1)
         Click("顾问报表", "统计")
-        Assert.Equal({"工作时长:3小时", "总费用:1300元", "工时费:433.3元/小时"}, {Ctl("顾问报表", "Label4").Text, Ctl("顾问报表", "Label5").Text, Ctl("顾问报表", "Label6").Text})
+        Assert.Equal({"工作时长:4小时", "总费用:1300元", "工时费:325元/小时"}, {Ctl("顾问报表", "Label4").Text, Ctl("顾问报表", "Label5").Text, Ctl("顾问报表", "Label6").Text})
         Dim months = CType(Ctl("顾问报表", "Chart1"), WinForm.Chart).Points
-        Assert.Equal({1.0, 2.0, 0.0}, months.Take(3).Select(Function(p) p.Y))
+        Assert.Equal({0.0, 2.5}, months.Skip(10).Select(Function(p) p.Y))
         Dim pie = CType(Ctl("顾问报表", "Chart2"), WinForm.Chart).Points
-        Assert.Equal({"咨询(1小时) 33.33%", "诉讼代理(2小时) 66.67%"}, pie.Select(Function(p) p.Legend & " " & p.Label))
-        Dim month = Date.Today.Year & "年_1月_"
-        Assert.Equal("咨询|1|1|1;诉讼代理|0|2|1;合计|1|3|2", Rows("顾问报表_Table1", "事务类型", month & "数量", "合计_工作时长", "合计_数量"))
+        Assert.Equal({"咨询(1.5小时) 37.5%", "诉讼代理(2.5小时) 62.5%"}, pie.Select(Function(p) p.Legend & " " & p.Label))
+        Assert.Equal("2025年_12月_数量", Tables("顾问报表_Table1").Cols(1).Name)
+        Assert.Equal("咨询|1|1.5|1;诉讼代理|0|2.5|1;合计|1|4|2", Rows("顾问报表_Table1", "事务类型", "2026年_1月_数量", "合计_工作时长", "合计_数量"))
         Assert.Equal("事务类型", Header("顾问报表", "导出"))
     End Sub
 

@@ -168,7 +168,7 @@ Namespace Foxtable
                 Result.Columns.Add(g.Name)
             Next
             Dim headOf = Function(r As SD.DataRow) String.Join("_", VGroups.Select(Function(g, i) String.Format(g.Name, r("v" & i))))
-            Dim heads = data.Rows.Cast(Of SD.DataRow).Select(headOf).Distinct().ToList()
+            Dim heads = data.Select("", String.Join(",", VGroups.Select(Function(g, i) "v" & i))).Select(headOf).Distinct().ToList()
             If HorizontalTotal Then heads.Add("合计")
             For Each h In heads
                 For Each t In Totals

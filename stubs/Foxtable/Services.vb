@@ -83,12 +83,13 @@ Namespace Foxtable
         End Function
     End Class
 
-    ' Opens a file, folder or page with the desktop's opener (Mono's own shell execute finds none here).
+    ' Opens a file, folder or page with the desktop's opener (Mono's own shell execute finds none here);
+    ' the code's backslash paths are given with slashes, as MONO_IOMAP reaches no further than Mono.
     Public Class Process
         Public File As String
 
         Public Sub Start()
-            Diagnostics.Process.Start("xdg-open", """" & File & """")
+            Diagnostics.Process.Start("xdg-open", """" & File.Replace("\", "/") & """")
         End Sub
     End Class
 
@@ -131,8 +132,13 @@ Namespace Foxtable
     Partial Public Class Table
         ' Stands in for the host's calculator: works out the typed sum, starting from the current cell.
         Public Sub OpenCalculator()
-            Dim expression = If(Grid Is Nothing OrElse Grid.CurrentCell Is Nothing, "", CStr(Grid.CurrentCell.Value))
-            If InputValue(expression, "计算器", "算式:") Then SWF.MessageBox.Show(expression & " = " & CStr(New SD.DataTable().Compute(expression, "")))
+            Dim expression = If(Grid Is Nothing OrElse Grid.CurrentCell Is Nothing, "", Convert.ToString(Grid.CurrentCell.Value))
+            If Not InputValue(expression, "计算器", "算式:") Then Return
+            Try
+                SWF.MessageBox.Show(expression & " = " & Convert.ToString(New SD.DataTable().Compute(expression, "")))
+            Catch ex As SD.InvalidExpressionException
+                SWF.MessageBox.Show("算式有误: " & ex.Message)
+            End Try
         End Sub
 
         Public Sub AutoSizeCols(Optional extra As Integer = 0)

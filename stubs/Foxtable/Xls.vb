@@ -98,11 +98,23 @@ Namespace Foxtable.XLS
     Public Class Cell
         Friend Cell As NPOI.SS.UserModel.ICell
 
+        ' A date shows as a date: one style of the book, made at its first date.
+        Private Shared Function DateStyle(book As NPOI.SS.UserModel.IWorkbook) As NPOI.SS.UserModel.ICellStyle
+            Dim format = book.CreateDataFormat().GetFormat("yyyy-MM-dd")
+            For i = 0 To book.NumCellStyles - 1
+                If book.GetCellStyleAt(i).DataFormat = format Then Return book.GetCellStyleAt(i)
+            Next
+            Dim style = book.CreateCellStyle()
+            style.DataFormat = format
+            Return style
+        End Function
+
         Friend Sub SetValue(value As Object)
             If value Is Nothing OrElse value Is DBNull.Value Then
                 Cell.SetCellType(NPOI.SS.UserModel.CellType.Blank)
             ElseIf TypeOf value Is Date Then
                 Cell.SetCellValue(CDate(value))
+                Cell.CellStyle = DateStyle(Cell.Sheet.Workbook)
             ElseIf TypeOf value Is Boolean Then
                 Cell.SetCellValue(CBool(value))
             ElseIf TypeOf value IsNot String AndAlso IsNumeric(value) Then
