@@ -13,8 +13,8 @@ CREATE TABLE [案件信息] (
     [对方当事人] TEXT,
     [代理阶段] TEXT,
     [诉讼请求] TEXT,
-    [标的额] REAL,
-    [诉讼利息] REAL,
+    [标的额] DOUBLE,
+    [诉讼利息] DOUBLE,
     [贷款种类] TEXT,
     [受理机关] TEXT,
     [立案时间] DATETIME,
@@ -27,24 +27,24 @@ CREATE TABLE [案件信息] (
     [备注] TEXT,
     [贷款逾期天数] INTEGER,
     [诉讼费收取] TEXT,
-    [诉讼费金额] REAL,
-    [公告费] REAL,
-    [补交诉讼费] REAL,
+    [诉讼费金额] DOUBLE,
+    [公告费] DOUBLE,
+    [补交诉讼费] DOUBLE,
     [案件结果] TEXT,
     [撤诉原因] TEXT,
     [约申请执行时间] DATETIME,
-    [退诉讼费金额] REAL,
-    [退公告费金额] REAL,
+    [退诉讼费金额] DOUBLE,
+    [退公告费金额] DOUBLE,
     [执行立案时间] DATETIME,
-    [执行标的] REAL,
-    [执行利息] REAL,
-    [收回公告费] REAL,
-    [收回诉讼费] REAL,
+    [执行标的] DOUBLE,
+    [执行利息] DOUBLE,
+    [收回公告费] DOUBLE,
+    [收回诉讼费] DOUBLE,
     [结案原因] TEXT,
-    [剩余金额] REAL,
-    [利息] REAL,
+    [剩余金额] DOUBLE,
+    [利息] DOUBLE,
     [法院执行情况] TEXT,
-    [其他费用] REAL,
+    [其他费用] DOUBLE,
     [费用名称] TEXT,
     [执行案号] TEXT,
     [执行法官] TEXT,
@@ -58,12 +58,12 @@ CREATE TABLE [案件信息] (
     [查封截止日] DATETIME,
     [冻结截止日] DATETIME,
     [扣押截止日] DATETIME,
-    [诉讼标的合计] REAL,
-    [执行标的合计] REAL,
-    [收回案件款合计] REAL,
-    [客户挽回损失] REAL,
-    [代理费] REAL,
-    [扣除税费] REAL
+    [诉讼标的合计] DOUBLE,
+    [执行标的合计] DOUBLE,
+    [收回案件款合计] DOUBLE,
+    [客户挽回损失] DOUBLE,
+    [代理费] DOUBLE,
+    [扣除税费] DOUBLE
 );
 
 CREATE TABLE [案件进展] (
@@ -83,8 +83,8 @@ CREATE TABLE [收回案件款] (
     [案件ID] INTEGER,
     [收回日期] DATETIME,
     [执行收回人] TEXT,
-    [收回本金] REAL,
-    [收回利息] REAL,
+    [收回本金] DOUBLE,
+    [收回利息] DOUBLE,
     [备注] TEXT
 );
 
@@ -135,7 +135,7 @@ CREATE TABLE [保全信息] (
     [案件名称] TEXT,
     [保全类型] TEXT,
     [保全财产] TEXT,
-    [保全金额] REAL,
+    [保全金额] DOUBLE,
     [保全日期] DATETIME,
     [截止日期] DATETIME,
     [备注] TEXT
@@ -158,7 +158,7 @@ CREATE TABLE [顾问单位] (
     [单位名称] TEXT,
     [联系人] TEXT,
     [联系电话] TEXT,
-    [顾问费] REAL,
+    [顾问费] DOUBLE,
     [备注] TEXT
 );
 
@@ -169,8 +169,8 @@ CREATE TABLE [工作记录] (
     [工作内容] TEXT,
     [开始时间] DATETIME,
     [结束时间] DATETIME,
-    [工作时长] REAL,
-    [收费金额] REAL
+    [工作时长] DOUBLE,
+    [收费金额] DOUBLE
 );
 
 CREATE TABLE [贷款案件] (
@@ -178,7 +178,7 @@ CREATE TABLE [贷款案件] (
     [单位ID] INTEGER,
     [贷款方] TEXT,
     [案件名称] TEXT,
-    [贷款金额] REAL,
+    [贷款金额] DOUBLE,
     [备注] TEXT
 );
 
@@ -188,24 +188,24 @@ CREATE TABLE [人损赔偿] (
     [年龄] INTEGER,
     [户籍] TEXT,
     [伤残等级] INTEGER,
-    [医疗费] REAL,
+    [医疗费] DOUBLE,
     [误工起始日] DATETIME,
     [误工截止日] DATETIME,
     [误工天数] INTEGER,
-    [日工资] REAL,
-    [误工费] REAL,
+    [日工资] DOUBLE,
+    [误工费] DOUBLE,
     [护理起始日] DATETIME,
     [护理截止日] DATETIME,
     [护理天数] INTEGER,
-    [护理费] REAL,
+    [护理费] DOUBLE,
     [住院天数] INTEGER,
-    [住院伙食补助费] REAL,
-    [营养费] REAL,
-    [交通费] REAL,
-    [残疾赔偿金] REAL,
-    [被扶养人生活费] REAL,
-    [精神损害抚慰金] REAL,
-    [赔偿总额] REAL,
+    [住院伙食补助费] DOUBLE,
+    [营养费] DOUBLE,
+    [交通费] DOUBLE,
+    [残疾赔偿金] DOUBLE,
+    [被扶养人生活费] DOUBLE,
+    [精神损害抚慰金] DOUBLE,
+    [赔偿总额] DOUBLE,
     [备注] TEXT
 );
 
@@ -221,14 +221,14 @@ CREATE TABLE [被抚养人] (
 CREATE TABLE [伤残指数] (
     [_Identify] INTEGER PRIMARY KEY AUTOINCREMENT,
     [伤残等级] INTEGER,
-    [赔偿指数] REAL
+    [赔偿指数] DOUBLE
 );
 
 CREATE TABLE [工伤参数] (
     [_Identify] INTEGER PRIMARY KEY AUTOINCREMENT,
     [伤残等级] INTEGER,
     [伤残补助金月数] INTEGER,
-    [伤残津贴比例] REAL
+    [伤残津贴比例] DOUBLE
 );
 
 CREATE TABLE [计算参数] (
@@ -236,24 +236,24 @@ CREATE TABLE [计算参数] (
     [省份] TEXT,
     [城市] TEXT,
     [年度] TEXT,
-    [全国城镇收入] REAL,
-    [全国农村收入] REAL,
-    [当地城镇收入] REAL,
-    [当地农村收入] REAL,
-    [当地平均工资] REAL,
-    [城镇消费支出] REAL,
-    [农村消费支出] REAL
+    [全国城镇收入] DOUBLE,
+    [全国农村收入] DOUBLE,
+    [当地城镇收入] DOUBLE,
+    [当地农村收入] DOUBLE,
+    [当地平均工资] DOUBLE,
+    [城镇消费支出] DOUBLE,
+    [农村消费支出] DOUBLE
 );
 
 CREATE TABLE [利率表] (
     [_Identify] INTEGER PRIMARY KEY AUTOINCREMENT,
     [调整日期] DATETIME,
     [截止日期] DATETIME,
-    [六月内] REAL,
-    [六月至一年] REAL,
-    [一年至三年] REAL,
-    [三年至五年] REAL,
-    [五年以上] REAL
+    [六月内] DOUBLE,
+    [六月至一年] DOUBLE,
+    [一年至三年] DOUBLE,
+    [三年至五年] DOUBLE,
+    [五年以上] DOUBLE
 );
 
 CREATE TABLE [提醒] (

@@ -34,7 +34,7 @@ Public Class FileTests
             sheet(i, 1).Value = "导入案" & i
             sheet(i, 5).Value = "当事人" & i
             sheet(i, 6).Value = "2025-06-0" & i
-            sheet(i, 11).Value = 1000 * i
+            sheet(i, 11).Value = 1000.01 * i
             sheet(i, 42).Value = If(i = 2, 300, 0)
         Next
         book.Save(file)
@@ -43,7 +43,7 @@ Public Class FileTests
         Reload()
         Dim second = DataTables("案件信息").Find("案件名称='导入案2'")
         Assert.Equal(New Date(2025, 6, 2), second("受理日期"))
-        Assert.Equal(2000.0, second("标的额"))
+        Assert.Equal(2000.02, second("标的额"))
         Assert.Equal(300.0, DataTables("收回案件款").Find("案件ID=" & second("_Identify"))("收回本金"))
         Assert.Single(DataTables("收回案件款").DataRows)
     End Sub

@@ -247,8 +247,11 @@ Namespace Foxtable.WinForm
             MyBase.OnValueChanged(e)
         End Sub
 
-        ' A blank picker that is opened or typed into takes the date it then shows (Mono raises no CloseUp).
+        ' A blank picker that is opened or typed into takes the date it then shows (Mono raises no CloseUp);
+        ' it starts at the current minute, as it shows no seconds.
         Public Sub New()
+            Dim now = Date.Now
+            MyBase.Value = now.AddTicks(-now.Ticks Mod TimeSpan.TicksPerMinute)
             AddHandler DropDown, Sub() If Blank Then OnValueChanged(EventArgs.Empty)
         End Sub
 

@@ -74,7 +74,7 @@ Namespace Foxtable
         Private Function ColumnType(sqlType As String) As Type
             Select Case sqlType.ToUpper()
                 Case "INTEGER" : Return GetType(Integer)
-                Case "REAL" : Return GetType(Double)
+                Case "REAL", "DOUBLE" : Return GetType(Double)
                 Case "DATETIME" : Return GetType(Date)
                 Case "BOOLEAN" : Return GetType(Boolean)
                 Case Else : Return GetType(String)
