@@ -9,6 +9,7 @@ Namespace Foxtable
         Public ProjectPath As String
         Public CurrentTable As Table
         Friend ProjectAssembly As Reflection.Assembly
+        Friend Running As Boolean
 
         Friend Function OpenDb() As Mono.Data.Sqlite.SqliteConnection
             Dim cn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & ProjectPath & "lawyer.mdb")
@@ -68,6 +69,7 @@ Namespace Foxtable
         Public Sub Run(project As Reflection.Assembly)
             Load(project)
             Forms("主窗口").Open()
+            Running = True
             SWF.Application.Run()
         End Sub
 
@@ -195,7 +197,7 @@ Namespace Foxtable
                     For Each f In Forms.Values
                         If f.Opened Then f.Close()
                     Next
-                    If SWF.Application.MessageLoop Then SWF.Application.ExitThread()
+                    If Running Then SWF.Application.ExitThread()
                 Finally
                     Exiting = False
                 End Try
