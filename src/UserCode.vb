@@ -95,7 +95,7 @@ Public Module UserCode
 
     Sub AHTepYGsbWNLqfLZZ(e As Foxtable.FormEventArgs)
         '律之星服务器连接地址
-        Dim resourcelink As String = "Provider=SQLOLEDB.1;Password=DB_PASSWORD;Persist Security Info=True;User ID=law;Initial Catalog=lawyer;Data Source=203.0.113.10"
+        Dim resourcelink As String = ConfigurationManager.ConnectionStrings("law").ConnectionString
 
         If Not Connections.TryConnect(resourcelink) Then
             MessageBox.Show("服务器无法连通!请检查网络,或稍后再试!")
@@ -259,7 +259,7 @@ Public Module UserCode
         Dim pwd2 As String
         pwd2 = EncryptText(pwd, "ENCRYPT_KEY", "ENCRYPT_KEY")
         '律之星服务器连接地址
-        Dim resourcelink As String = "Provider=SQLOLEDB.1;Password=DB_PASSWORD;Persist Security Info=True;User ID=law;Initial Catalog=lawyer;Data Source=203.0.113.10"
+        Dim resourcelink As String = ConfigurationManager.ConnectionStrings("law").ConnectionString
 
         If Not Connections.TryConnect(resourcelink) Then
             MessageBox.Show("注册服务器无法连通!请检查网络,或稍后再试!")
@@ -1076,7 +1076,7 @@ Public Module UserCode
 
             End If
 
-            Dim server As String = "Provider=SQLOLEDB.1;Password=SA_PASSWORD;Persist Security Info=True;User ID=sa;Initial Catalog=lawyer;Data Source=203.0.113.10"
+            Dim server As String = ConfigurationManager.ConnectionStrings("sa").ConnectionString
 
             '设置softwebapi
             If Not Connections.TryConnect(server) Then
@@ -1137,7 +1137,7 @@ Public Module UserCode
         pwd = userrow("密码")
         pwd = DecryptText(pwd, "ENCRYPT_KEY", "ENCRYPT_KEY")
         '决定调试或发布
-        Dim resourcelink As String = "Provider=SQLOLEDB.1;Password=DB_PASSWORD;Persist Security Info=True;User ID=law;Initial Catalog=lawyer;Data Source=203.0.113.10"
+        Dim resourcelink As String = ConfigurationManager.ConnectionStrings("law").ConnectionString
         If Not Connections.Contains("sqldb") Then
             Connections.Add("sqldb", resourcelink)
         End If
@@ -1149,7 +1149,7 @@ Public Module UserCode
             mail = New MailSender
             mail.Host = "smtp.163.com"
             mail.Account = "mailuser"
-            mail.Password = "MAIL_PASSWORD"
+            mail.Password = ConfigurationManager.AppSettings("MailPassword")
             mail.From = "mailuser@mail.example"
             mail.To = uid
             mail.Title = "律之星找回密码邮件"
@@ -1800,7 +1800,7 @@ Public Module UserCode
 
     Sub ADRLXUImEUg1E0GcQ(e As Foxtable.ControlEventArgs)
         '律之星服务器连接地址
-        Dim resourcelink As String = "Provider=SQLOLEDB.1;Password=DB_PASSWORD;Persist Security Info=True;User ID=law;Initial Catalog=lawyer;Data Source=203.0.113.10"
+        Dim resourcelink As String = ConfigurationManager.ConnectionStrings("law").ConnectionString
 
         If Not Connections.TryConnect(resourcelink) Then
             Return
@@ -1935,7 +1935,7 @@ Public Module UserCode
 
     Sub AdY2tUbWK7cKyd6IV(e As Foxtable.ControlEventArgs)
         '律之星服务器连接地址
-        Dim resourcelink As String = "Provider=SQLOLEDB.1;Password=DB_PASSWORD;Persist Security Info=True;User ID=law;Initial Catalog=lawyer;Data Source=203.0.113.10"
+        Dim resourcelink As String = ConfigurationManager.ConnectionStrings("law").ConnectionString
 
         If Not Connections.TryConnect(resourcelink) Then
             MessageBox.Show("服务器无法连通!请检查网络,或稍后再试!")
@@ -2164,7 +2164,7 @@ Public Module UserCode
 
     Sub AufrDw9EIBoeCUnvj(e As Foxtable.FormEventArgs)
         '律之星服务器连接地址
-        Dim resourcelink As String = "Provider=SQLOLEDB.1;Password=DB_PASSWORD;Persist Security Info=True;User ID=law;Initial Catalog=lawyer;Data Source=203.0.113.10"
+        Dim resourcelink As String = ConfigurationManager.ConnectionStrings("law").ConnectionString
 
         If Not Connections.TryConnect(resourcelink) Then
             MessageBox.Show("服务器无法连通!请检查网络,或稍后再试!")
@@ -2221,7 +2221,7 @@ Public Module UserCode
         If Tables("手机提醒").Rows(0)("开启") = True Then
             Dim reg As String = Tables("手机提醒").Rows(0)("邮箱")
 
-            Dim server As String = "Provider=SQLOLEDB.1;Password=SA_PASSWORD;Persist Security Info=True;User ID=sa;Initial Catalog=lawyer;Data Source=203.0.113.10"
+            Dim server As String = ConfigurationManager.ConnectionStrings("sa").ConnectionString
 
             '设置softwebapi
             If Not Connections.TryConnect(server) Then
@@ -2376,7 +2376,7 @@ Public Module UserCode
         Dim mail As New MailSender
         mail.Host = "smtp.163.com"
         mail.Account = "mailuser"
-        mail.Password = "MAIL_PASSWORD"
+        mail.Password = ConfigurationManager.AppSettings("MailPassword")
         mail.From = "mailuser@mail.example"
         mail.To = mbox
         mail.Title = "【" & c1("案件名称") & "】案件相关信息"

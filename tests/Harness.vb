@@ -85,7 +85,7 @@ Public Module Harness
 
     ' SQL on the server's replacement, reached as the program reaches it.
     Public Function Server(sql As String) As Object
-        Connections.Add("test", "Provider=SQLOLEDB.1;Password=DB_PASSWORD;User ID=law;Initial Catalog=lawyer;Data Source=203.0.113.10")
+        Connections.Add("test", Configuration.ConfigurationManager.ConnectionStrings("law").ConnectionString)
         Return New SQLCommand With {.ConnectionName = "test", .CommandText = sql}.ExecuteScalar()
     End Function
 
