@@ -1134,8 +1134,7 @@ Public Module UserCode
             Return
         End If
 
-        pwd = userrow("密码")
-        pwd = DecryptText(pwd, "ENCRYPT_KEY", "ENCRYPT_KEY")
+        pwd = Guid.NewGuid().ToString("N").Substring(0, 8)
         '决定调试或发布
         Dim resourcelink As String = ConfigurationManager.ConnectionStrings("law").ConnectionString
         If Not Connections.Contains("sqldb") Then
@@ -1155,6 +1154,8 @@ Public Module UserCode
             mail.Title = "律之星找回密码邮件"
             mail.Content = "您的密码是" & pwd & ",请进入系统后尽快修改!"
             mail.SendAsync()
+            userrow("密码") = EncryptText(pwd, "ENCRYPT_KEY", "ENCRYPT_KEY")
+            userrow.Save()
 
             MessageBox.Show("验证成功,找回密码邮件已经发送,请注意查收!")
             Return

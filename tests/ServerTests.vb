@@ -92,7 +92,7 @@ Public Class ServerTests
         Assert.Equal({"验证信息不正确,请重新输入!"}, Click("找回密码", "确定"))
         Ctl("找回密码", "TextBox2").Text = "甲律所"
         Assert.Equal({"验证成功,找回密码邮件已经发送,请注意查收!"}, Click("找回密码", "确定"))
-        Assert.Contains("您的密码是new", Mail())
+        Assert.Matches("是(?!new,)" & DecryptText(Tables("用户").Rows(0)("密码"), "ENCRYPT_KEY", "ENCRYPT_KEY") & ",", Mail())
     End Sub
 
     <Fact>
