@@ -23,7 +23,7 @@ Public Module UserCode
         Dim gwf As Double = Tables("顾问单位").Current("顾问费")
         Dim fy As Double = Tables("顾问单位.工作记录").Compute("Sum(收费金额)", "开始时间>='" & starttime & "' and 开始时间<='" & endtime & "'")
         e.Form.Controls("Label5").text = "总费用:" & gwf + fy & "元"
-        Dim gsf As Double = Round2((gwf + fy) / hours, 1)
+        Dim gsf As Double = If(hours = 0, 0, Round2((gwf + fy) / hours, 1))
         e.Form.Controls("Label6").text = "工时费:" & gsf & "元/小时"
         '每月工作时长
         Dim builder1 As New Foxtable.DataTableBuilder("统计")
@@ -805,7 +805,7 @@ Public Module UserCode
     End Sub
 
     Sub AK9y9MRNtEKCchFZn(e As Foxtable.ControlEventArgs)
-        Dim key As String = e.Form.Controls("TextBox1").text
+        Dim key As String = Replace(e.Form.Controls("TextBox1").text, "'", "''")
         Dim ltype As String = e.Form.Controls("ComboBox1").text
         Dim filter As String = ""
         If key <> "" Then
@@ -888,7 +888,7 @@ Public Module UserCode
                 r("执行法官电话") = sheet(i, 47).Text
                 r.Save()
 
-                Dim skje As Double = sheet(i, 42).Text
+                Dim skje As Double = If(sheet(i, 42).Text = "", 0, CDbl(sheet(i, 42).Text))
                 If skje > 0 Then
                     '导入收回款
                     Dim r1 As Row = Tables("案件信息.收回案件款").AddNew()
@@ -1178,6 +1178,10 @@ Public Module UserCode
         Dim dt2 As DataTable = Datatables("顾问单位")
         Dim dt3 As DataTable = Datatables("工作记录")
         Dim year As String = e.Form.Controls("ComboBox1").text
+        If year = "" Then
+            MessageBox.Show("请选择【年度】!")
+            Return
+        End If
         Dim starttime As DateTime = New Date(year, 1, 1)
         Dim endtime As New Date(year, 12, 31)
 
@@ -2069,7 +2073,7 @@ Public Module UserCode
 
         Dim r As DataRow
         Dim r1 As DataRow
-        r = Datatables("利率表").Find("[调整日期]<='" & ksrq & "' and [截止日期]>='" & ksrq & "'")
+        r = Datatables("利率表").Find("[调整日期]<='" & ksrq & "' and ([截止日期]>='" & ksrq & "' or [截止日期] is null)")
         If Not r Is Nothing Then
             r1 = Datatables("利息表").AddNew()
             r1("期间起始日") = ksrq
@@ -2101,7 +2105,7 @@ Public Module UserCode
 
         End If
 
-        Dim list As List(Of DataRow) = DataTables("利率表").Select("[调整日期] >='" & r1("期间终止日") & "' and [调整日期] <='" & jssj & "'")
+        Dim list As List(Of DataRow) = DataTables("利率表").Select("[调整日期] >='" & If(r1 Is Nothing, ksrq, r1("期间终止日")) & "' and [调整日期] <='" & jssj & "'")
         For Each r In list
             If Not r Is Nothing Then
                 r1 = DataTables("利息表").AddNew()
@@ -2386,8 +2390,8 @@ Public Module UserCode
     End Sub
 
     Sub AEvuitJV7ScxfFAP1(e As Foxtable.ControlEventArgs)
-        Dim anh As String = e.Form.Controls("TextBox11").text
-        Dim dsr As String = e.Form.Controls("TextBox14").text
+        Dim anh As String = Replace(e.Form.Controls("TextBox11").text, "'", "''")
+        Dim dsr As String = Replace(e.Form.Controls("TextBox14").text, "'", "''")
         Dim nd As String = e.Form.Controls("ComboBox1").text
         Dim aylx As String = e.Form.Controls("ComboBox2").text
         Dim filter As String = ""

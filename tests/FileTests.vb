@@ -35,7 +35,7 @@ Public Class FileTests
             sheet(i, 5).Value = "当事人" & i
             sheet(i, 6).Value = "2025-06-0" & i
             sheet(i, 11).Value = 1000.01 * i
-            sheet(i, 42).Value = If(i = 2, 300, 0)
+            sheet(i, 42).Value = If(i = 2, 300, "")
         Next
         book.Save(file)
         Open("案件信息")
