@@ -510,16 +510,18 @@ Public Module UserCode
         '案件进展计划完成不在计划时间
         result = dt2.Select("[计划开始时间]<'" & Date.Today.AddDays(1) & " 23:00' and [计划开始时间]>'" & Date.Today.AddDays(1) & " 03:00'")
         For Each row As DataRow In result
-            tixing.AddNew()
             Dim currentCase As DataRow = dt1.Find("_Identify=" & CStr(row("案件ID")))
+            If currentCase Is Nothing Then Continue For
+            tixing.AddNew()
             tixing.Current("案件名称") = currentCase("案件名称")
             tixing.Current("提醒事项") = row("案件进展") & "计划于明天" & CStr(row("计划开始时间")) & "开始,请提前准备!"
         Next
 
         result = dt2.Select("[计划完成时间]<'" & Date.Today.AddDays(2) & " 23:00' and [计划完成时间]>'" & Date.Today.AddDays(2) & " 03:00'")
         For Each row As DataRow In result
-            tixing.AddNew()
             Dim currentCase As DataRow = dt1.Find("_Identify=" & CStr(row("案件ID")))
+            If currentCase Is Nothing Then Continue For
+            tixing.AddNew()
             tixing.Current("案件名称") = currentCase("案件名称")
             tixing.Current("提醒事项") = row("案件进展") & "计划于后天" & CStr(row("计划完成时间")) & "结束,请尽快完成工作!"
         Next
