@@ -551,10 +551,10 @@ Public Module UserCode
         Dim result As DialogResult
         result = MessageBox.Show("还原数据将使用备份覆盖现有数据库,是否确认?", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
         If result = DialogResult.Yes Then
-            Dim dt1 As New FolderBrowserDialog
-            dt1.Description = "选择备份文件存放的文件夹"
-            If dt1.ShowDialog = DialogResult.OK Then
-                Dim sPath As String = dt1.SelectedPath
+            Dim dialog As New FolderBrowserDialog
+            dialog.Description = "选择备份文件存放的文件夹"
+            If dialog.ShowDialog = DialogResult.OK Then
+                Dim sPath As String = dialog.SelectedPath
 
                 FileSys.CopyFile(System.IO.Path.Combine(sPath, "lawyer.mdb"), ProjectPath & "lawyer.mdb", True)
                 MessageBox.Show("还原完成!")
@@ -586,10 +586,10 @@ Public Module UserCode
 
     Sub Aj1N72ZxaUfYU4IfP(e As Foxtable.ControlEventArgs)
         '备份
-        Dim dt1 As New FolderBrowserDialog
-        dt1.Description = "选择备份文件存放的文件夹"
-        If dt1.ShowDialog = DialogResult.OK Then
-            Dim sPath As String = dt1.SelectedPath
+        Dim dialog As New FolderBrowserDialog
+        dialog.Description = "选择备份文件存放的文件夹"
+        If dialog.ShowDialog = DialogResult.OK Then
+            Dim sPath As String = dialog.SelectedPath
             FileSys.CopyFile(ProjectPath & "lawyer.mdb", System.IO.Path.Combine(sPath, "lawyer.mdb"), True)
             MessageBox.Show("备份完成!")
         End If
