@@ -274,8 +274,8 @@ Public Module UserCode
         Dim sqlcmd As New SQLCommand
         sqlcmd.ConnectionName = "sqldb"
         sqlcmd.CommandText = "insert into reguser(username,pwd,email,lvsuo,regtime,cid,tjr) values('" & Replace(username, "'", "''") & "','" & pwd2 & "','" & Replace(email, "'", "''") & "','" & Replace(lvsuo, "'", "''") & "',getdate(),'" & ComputerId & "','" & Replace(tjr, "'", "''") & "')"
-        Dim reuslt As Integer = sqlcmd.ExecuteNonQuery()
-        If reuslt = 1 Then
+        Dim result As Integer = sqlcmd.ExecuteNonQuery()
+        If result = 1 Then
             '设置用户
             Dim row As Row = Tables("用户").Rows(0)
             row("用户名") = username
@@ -576,12 +576,12 @@ Public Module UserCode
 
     Sub AsASIvPfjkV9B0PME(e As Foxtable.FormEventArgs)
         Dim sysyear As Integer = Date.Today.Year
-        Dim comminlist As String = sysyear
+        Dim yearlist As String = sysyear
         For i As Integer = 1 To 10
             Dim year1 As Integer = sysyear - i
-            comminlist = comminlist & "|" & year1
+            yearlist = yearlist & "|" & year1
         Next
-        e.Form.Controls("ComboBox1").ComboList = comminlist
+        e.Form.Controls("ComboBox1").ComboList = yearlist
     End Sub
 
     Sub Aj1N72ZxaUfYU4IfP(e As Foxtable.ControlEventArgs)
@@ -980,12 +980,12 @@ Public Module UserCode
         End If
         '加载案件选择的列
         Dim sysyear As Integer = Date.Today.Year
-        Dim comminlist As String = sysyear
+        Dim yearlist As String = sysyear
         For i As Integer = 1 To 10
             Dim year1 As Integer = sysyear - i
-            comminlist = comminlist & "|" & year1
+            yearlist = yearlist & "|" & year1
         Next
-        e.Form.Controls("ComboBox1").ComboList = comminlist
+        e.Form.Controls("ComboBox1").ComboList = yearlist
 
         If FileSys.FileExists(ProjectPath & "setcol.txt") Then
             Dim str As String = FileSys.ReadAllText(ProjectPath & "setcol.txt")
@@ -1750,10 +1750,10 @@ Public Module UserCode
 
     Sub Ad8gWtgS2D2pLtvrh(e As Foxtable.TreeViewEventArgs)
         If e.Node.Level = 1 Then
-            Dim currentCase As Row = Tables("案例法规库").Current
+            Dim currentEntry As Row = Tables("案例法规库").Current
             Dim dr As DataRow = e.Node.DataRow
-            currentCase("分类") = dr("名称")
-            e.Form.DropDownBox.Value = currentCase("分类")
+            currentEntry("分类") = dr("名称")
+            e.Form.DropDownBox.Value = currentEntry("分类")
             e.Form.DropDownBox.CloseDropdown()
 
         End If
@@ -2360,25 +2360,25 @@ Public Module UserCode
     '发送案件信息到邮箱
     Sub AXC6N7esN8P0AL21E(e As Foxtable.ControlEventArgs)
         Dim mbox As String
-        Dim re As String
+        Dim content As String
 
         If Not InputValue(mbox, "邮件地址", "请输入要发送的邮箱:") Then Return
-        Dim c1 As Row
-        c1 = Tables("案件信息").Current
-        re = "此邮件为律之星软件发送,请勿回复!" & vbLf
-        re = re & "【案件名称】:" & c1("案件名称") & vbLf
-        re = re & "【案号】:" & c1("案号") & vbLf
-        re = re & "【当事人】:" & c1("当事人") & vbLf
-        re = re & "【受理机关】:" & c1("受理机关") & vbLf
-        re = re & "【法官】:" & c1("法官") & vbLf
-        re = re & "【立案时间】:" & c1("立案时间") & vbLf
-        re = re & "【开庭时间】:" & c1("开庭时间") & vbLf
-        re = re & "【开庭地点】:" & c1("扩展3") & vbLf
-        re = re & "以下是案件进展情况:" & vbLf
-        Dim c2 As List(Of DataRow)
-        c2 = DataTables("案件进展").Select("案件ID=" & CStr(c1("_Identify")))
-        For Each r As DataRow In c2
-            re = re & "【" & r("案件进展") & "】,完成时间:" & r("完成时间") & " 备注:" & r("备注") & vbLf
+        Dim currentcase As Row
+        currentcase = Tables("案件信息").Current
+        content = "此邮件为律之星软件发送,请勿回复!" & vbLf
+        content = content & "【案件名称】:" & currentcase("案件名称") & vbLf
+        content = content & "【案号】:" & currentcase("案号") & vbLf
+        content = content & "【当事人】:" & currentcase("当事人") & vbLf
+        content = content & "【受理机关】:" & currentcase("受理机关") & vbLf
+        content = content & "【法官】:" & currentcase("法官") & vbLf
+        content = content & "【立案时间】:" & currentcase("立案时间") & vbLf
+        content = content & "【开庭时间】:" & currentcase("开庭时间") & vbLf
+        content = content & "【开庭地点】:" & currentcase("扩展3") & vbLf
+        content = content & "以下是案件进展情况:" & vbLf
+        Dim progress As List(Of DataRow)
+        progress = DataTables("案件进展").Select("案件ID=" & CStr(currentcase("_Identify")))
+        For Each r As DataRow In progress
+            content = content & "【" & r("案件进展") & "】,完成时间:" & r("完成时间") & " 备注:" & r("备注") & vbLf
         Next
         Dim mail As New MailSender
         mail.Host = "smtp.163.com"
@@ -2386,8 +2386,8 @@ Public Module UserCode
         mail.Password = ConfigurationManager.AppSettings("MailPassword")
         mail.From = "mailuser@mail.example"
         mail.To = mbox
-        mail.Title = "【" & c1("案件名称") & "】案件相关信息"
-        mail.Content = re
+        mail.Title = "【" & currentcase("案件名称") & "】案件相关信息"
+        mail.Content = content
         mail.SendAsync()
     End Sub
 
@@ -2454,19 +2454,19 @@ Public Module UserCode
 
     Sub AB7OzHEdRQz1o7BcJ(e As Foxtable.ControlEventArgs)
         Dim srcrow As Row = Tables("服务器基数_Table1").Current
-        Dim n2 As Row = Tables("计算参数").AddNew()
+        Dim newrow As Row = Tables("计算参数").AddNew()
         If Not srcrow Is Nothing Then
-            n2("省份") = srcrow("省份")
-            n2("城市") = srcrow("城市")
-            n2("年度") = srcrow("年份")
-            n2("全国城镇收入") = srcrow("全国城镇收入")
-            n2("全国农村收入") = srcrow("全国农村收入")
-            n2("当地城镇收入") = srcrow("当地城镇收入")
-            n2("当地农村收入") = srcrow("当地农村收入")
-            n2("当地平均工资") = srcrow("当地平均工资")
-            n2("城镇消费支出") = srcrow("城镇消费支出")
-            n2("农村消费支出") = srcrow("农村消费支出")
-            n2.Save()
+            newrow("省份") = srcrow("省份")
+            newrow("城市") = srcrow("城市")
+            newrow("年度") = srcrow("年份")
+            newrow("全国城镇收入") = srcrow("全国城镇收入")
+            newrow("全国农村收入") = srcrow("全国农村收入")
+            newrow("当地城镇收入") = srcrow("当地城镇收入")
+            newrow("当地农村收入") = srcrow("当地农村收入")
+            newrow("当地平均工资") = srcrow("当地平均工资")
+            newrow("城镇消费支出") = srcrow("城镇消费支出")
+            newrow("农村消费支出") = srcrow("农村消费支出")
+            newrow.Save()
             MessageBox.Show("地区基数下载完成!")
         End If
 
