@@ -1173,9 +1173,9 @@ Public Module UserCode
         Dim anjjecount As Double
         Dim anjshoufei As Double
         Dim anjzongsun As Double
-        Dim gwftotal As Double
+        Dim income As Double
         Dim gwf As Double
-        Dim worktime As Double
+        Dim workfee As Double
         Dim dt1 As DataTable = Datatables("案件信息")
         Dim dt2 As DataTable = Datatables("顾问单位")
         Dim dt3 As DataTable = Datatables("工作记录")
@@ -1203,11 +1203,11 @@ Public Module UserCode
         '总顾问费
         gwf = dt2.Compute("Sum(顾问费)")
         '工作时间
-        worktime = dt3.Compute("Sum(收费金额)", "开始时间>=#" & starttime & "# and 开始时间<=#" & endtime & "#")
-        e.Form.Controls("Label13").text = gwf + worktime & "元"
+        workfee = dt3.Compute("Sum(收费金额)", "开始时间>=#" & starttime & "# and 开始时间<=#" & endtime & "#")
+        e.Form.Controls("Label13").text = gwf + workfee & "元"
 
-        gwftotal = anjzongsun + gwf + worktime - anjshoufei
-        e.Form.Controls("Label11").text = gwftotal & "元"
+        income = anjzongsun + gwf + workfee - anjshoufei
+        e.Form.Controls("Label11").text = income & "元"
     End Sub
 
     '删除计算参数
@@ -2032,12 +2032,12 @@ Public Module UserCode
     Sub A20afziSg1AkgkNpB(e As Foxtable.ControlEventArgs)
 
         Dim hkje As Double
-        Dim nd As Double
+        Dim multiple As Double
         Dim jssj As Date
         Dim ksrq As Date
         Dim lxb As Table
 
-        nd = e.Form.Controls("NumericComboBox2").value
+        multiple = e.Form.Controls("NumericComboBox2").value
         hkje = e.Form.Controls("NumericComboBox1").value
 
         ksrq = e.Form.Controls("DateTimePicker1").value
@@ -2103,7 +2103,7 @@ Public Module UserCode
             jg = r1("期间终止日") - r1("期间起始日")
             sc = jg.TotalDays + 1
             r1("期间天数") = sc
-            r1("期间利息") = Round2(hkje * sc * r1("期间利率") / 36000 * nd, 2)
+            r1("期间利息") = Round2(hkje * sc * r1("期间利率") / 36000 * multiple, 2)
 
         End If
 
@@ -2136,7 +2136,7 @@ Public Module UserCode
                 jg = r1("期间终止日") - r1("期间起始日")
                 sc = jg.TotalDays + 1
                 r1("期间天数") = sc
-                r1("期间利息") = Round2(hkje * sc * r1("期间利率") / 36000 * nd, 2)
+                r1("期间利息") = Round2(hkje * sc * r1("期间利率") / 36000 * multiple, 2)
             End If
         Next
 
@@ -2392,17 +2392,17 @@ Public Module UserCode
     End Sub
 
     Sub AEvuitJV7ScxfFAP1(e As Foxtable.ControlEventArgs)
-        Dim anh As String = Replace(e.Form.Controls("TextBox11").text, "'", "''")
-        Dim dsr As String = Replace(e.Form.Controls("TextBox14").text, "'", "''")
+        Dim casename As String = Replace(e.Form.Controls("TextBox11").text, "'", "''")
+        Dim caseno As String = Replace(e.Form.Controls("TextBox14").text, "'", "''")
         Dim nd As String = e.Form.Controls("ComboBox1").text
-        Dim aylx As String = e.Form.Controls("ComboBox2").text
+        Dim status As String = e.Form.Controls("ComboBox2").text
         Dim filter As String = ""
-        If anh <> "" Then
-            filter = filter & "and [案件名称] Like '%" & anh & "%' "
+        If casename <> "" Then
+            filter = filter & "and [案件名称] Like '%" & casename & "%' "
 
         End If
-        If dsr <> "" Then
-            filter = filter & "and ([案号] Like '%" & dsr & "%' or [备注] like '%" & dsr & "%')"
+        If caseno <> "" Then
+            filter = filter & "and ([案号] Like '%" & caseno & "%' or [备注] like '%" & caseno & "%')"
 
         End If
         If nd <> "" Then
@@ -2413,8 +2413,8 @@ Public Module UserCode
             filter = filter & "and 受理日期 >= #" & s1 & "# And 受理日期 <= #" & e1 & "# "
 
         End If
-        If aylx <> "" Then
-            filter = filter & "and [扩展1] Like '%" & aylx & "%' "
+        If status <> "" Then
+            filter = filter & "and [扩展1] Like '%" & status & "%' "
 
         End If
         If filter <> "" Then
